@@ -10,6 +10,7 @@ Imports Microsoft.Win32
 ''' The auto-complete list is stored in the Windows registry under HKEY_CURRENT_USER\Software\QuabeTro\AutoComplete
 ''' </para>
 ''' </remarks>
+<System.ComponentModel.TypeConverter(GetType(Design.StringSourceConverter))> _
 Public NotInheritable Class RegistryStringSource
     Implements IStringSource
     '
