@@ -133,6 +133,7 @@ Public NotInheritable Class RegistryStringSource
     Private Sub IStringSource_RemoveString(ByVal s As String) Implements IStringSource.RemoveString
         If _List.ContainsKey(s) Then
             _List.Remove(s)
+            _ListToAdd.Remove(s)
             _ListToRemove.Add(s)
         End If
     End Sub

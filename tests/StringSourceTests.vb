@@ -36,10 +36,12 @@ Public Class StringSourceTests
         Dim source As IStringSource = LoadedSource()
         source.AddString("one")
         source.AddString("two")
+        source.AddString("three")
+        source.RemoveString("three")
         source.Save()
         source.RemoveString("one")
         source.Save()
-        source.AddString("three")
+        source.AddString("four")
         source.Load()
 
         Assert.Equal(1, source.Count)
