@@ -54,10 +54,9 @@ Public Class FormManagerTests
 
     <Fact>
     Public Sub StringsOfOneNamespaceAreNotOfferedToAnotherUntilItsNamespaceChanges()
-        Using form As New TestForm("Tests.Form\Fruit")
-            form.Box.Text = "Apple"
-            form.ValidateChildren()
-        End Using
+        Dim fruit As IStringSource = New RegistryStringSource("Tests.Form\Fruit")
+        fruit.AddString("Apple")
+        fruit.Save()
 
         Using form As New TestForm("Tests.Form\Tree")
             form.Box.Text = "ap"
