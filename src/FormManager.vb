@@ -76,6 +76,7 @@ Public NotInheritable Class FormManager
             End Get
             Set(ByVal value As String)
                 _Namespace = value
+                ' Setting the source again moves a registry source to the new namespace.
                 Me.StringSource = _StringSource
             End Set
         End Property
