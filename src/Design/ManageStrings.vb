@@ -161,17 +161,19 @@ Namespace Design
         End Sub
 
         Private Sub OnAddButtonClick(ByVal sender As Object, ByVal e As EventArgs) Handles AddButton.Click
-            If Me.SelectedSource IsNot Nothing Then
-                Me.SelectedSource.AddString(Me.NewString.Text)
+            Dim source As IStringSource = Me.SelectedSource
+            If source IsNot Nothing Then
+                source.AddString(Me.NewString.Text)
                 Me.NewString.Clear()
-                Change(Me.SelectedSource)
+                Change(source)
             End If
         End Sub
 
         Private Sub OnRemoveButtonClick(ByVal sender As Object, ByVal e As EventArgs) Handles RemoveButton.Click
-            If Me.SelectedSource IsNot Nothing AndAlso Me.StringList.SelectedItem IsNot Nothing Then
-                Me.SelectedSource.RemoveString(CStr(Me.StringList.SelectedItem))
-                Change(Me.SelectedSource)
+            Dim source As IStringSource = Me.SelectedSource
+            If source IsNot Nothing AndAlso Me.StringList.SelectedItem IsNot Nothing Then
+                source.RemoveString(CStr(Me.StringList.SelectedItem))
+                Change(source)
             End If
         End Sub
 
