@@ -48,6 +48,7 @@ Friend Class StringSourceACListAdapter
 
     Public Function [Next](ByVal celt As Integer, ByVal rgelt() As String, ByRef pceltFetched As Integer) As Integer Implements System.Runtime.InteropServices.UCOMIEnumString.Next
         '
+        pceltFetched = 0
         Try
             ' This is the number of strings left from the current position; zero or less means
             ' the enumeration is exhausted.
@@ -69,6 +70,7 @@ Friend Class StringSourceACListAdapter
                 For i = 0 To advanced - 1
                     rgelt(i) = Me._Source.Item(Me._Current)
                     Me._Current += 1
+                    pceltFetched += 1
                 Next
                 '
             End If
@@ -84,6 +86,8 @@ Friend Class StringSourceACListAdapter
             If Switch.TraceError Then
                 Trace.WriteLine(x.ToString, "AutoComplete")
             End If
+            ' E_FAIL: the source failed, and pceltFetched counts the strings stored before it did.
+            Return &H80004005
         End Try
         '
     End Function
@@ -94,10 +98,12 @@ Friend Class StringSourceACListAdapter
     End Function
 
     Public Function Skip(ByVal celt As Integer) As Integer Implements System.Runtime.InteropServices.UCOMIEnumString.Skip
-        ' Skipping past the end clamps the position to Count, so Next then returns no strings.
+        ' Skipping past the end clamps the position to Count, so Next then returns no strings,
+        ' and the result is 1 (S_FALSE) because fewer than celt strings were skipped.
         Me._Current += celt
         If Me._Current > Me._Source.Count Then
             Me._Current = Me._Source.Count
+            Return 1
         End If
     End Function
 

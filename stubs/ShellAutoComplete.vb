@@ -121,8 +121,9 @@ Namespace Interop
         End Function
 
         Public Function Skip(ByVal celt As Integer) As Integer Implements UCOMIEnumString.Skip
-            _Current = Math.Min(_Current + celt, Strings.Count)
-            Return 0
+            Dim wanted As Integer = _Current + celt
+            _Current = Math.Min(wanted, Strings.Count)
+            Return If(wanted > Strings.Count, 1, 0)
         End Function
 
     End Class

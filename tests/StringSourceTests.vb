@@ -57,13 +57,16 @@ Public Class StringSourceTests
         source.AddString("c")
         Dim adapter As New StringSourceACListAdapter(source)
         Dim strings(1) As String
+        Dim fetched As Integer = -1
 
-        Assert.Equal(0, adapter.Next(2, strings, 0))
+        Assert.Equal(0, adapter.Next(2, strings, fetched))
         Assert.Equal(New String() {"a", "b"}, strings)
+        Assert.Equal(2, fetched)
         Dim clone As Runtime.InteropServices.UCOMIEnumString = Nothing
         adapter.Clone(clone)
-        Assert.Equal(1, adapter.Next(2, strings, 0))
+        Assert.Equal(1, adapter.Next(2, strings, fetched))
         Assert.Equal("c", strings(0))
+        Assert.Equal(1, fetched)
 
         Assert.Equal(0, clone.Next(1, strings, 0))
         Assert.Equal("c", strings(0))
