@@ -32,7 +32,7 @@ Public NotInheritable Class FileSystemStringSource
             ' The options call is made only when the object also implements IACList2;
             ' otherwise its default behaviour is kept.
             If TypeOf _List Is IACList2 Then
-                CType(_List, IACList2).SetOptions(Convert.ToUInt32(16))
+                CType(_List, IACList2).SetOptions(16)
             End If
         Catch x As Exception
             If Switch.TraceError Then

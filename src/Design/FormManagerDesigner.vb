@@ -186,7 +186,7 @@ Public NotInheritable Class FormManagerDesigner
             Else
                 ' With no designer host, this reports not loading, so Initialize takes the prompt
                 ' path.
-                Return CType(0, Boolean)
+                Return False
             End If
         End Get
     End Property
@@ -202,7 +202,7 @@ Public NotInheritable Class FormManagerDesigner
         Me._RootComponentFullName = vHost.RootComponentClassName
 
         ' parse out name
-        Dim i As Integer = Me._RootComponentFullName.LastIndexOf(Char.Parse("."))
+        Dim i As Integer = Me._RootComponentFullName.LastIndexOf("."c)
         ' For "App.Forms.Form1" this gives "Form1"; with no dot, or a dot only at index 0, the
         ' full name is kept.
         If i > 0 Then
@@ -214,7 +214,7 @@ Public NotInheritable Class FormManagerDesigner
 
     Private ReadOnly Property Manager() As FormManager
         Get
-            Return CType(CType(Component, FormManager), FormManager)
+            Return CType(Component, FormManager)
         End Get
     End Property
 

@@ -137,7 +137,7 @@ Namespace Design
 
         Public Overrides Function EditValue(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal provider As System.IServiceProvider, ByVal value As Object) As Object
 
-            _editorService = CType(CType(context, IServiceProvider).GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
+            _editorService = CType(context.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
 
             If _editorService IsNot Nothing Then
 
