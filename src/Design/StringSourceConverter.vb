@@ -23,8 +23,7 @@ Namespace Design
                 ' Only the parameterless constructor is used, so the generated code recreates the
                 ' type with no arguments.
                 Dim ci As ConstructorInfo = value.GetType.GetConstructor(System.Type.EmptyTypes)
-                Dim instance As InstanceDescriptor = New InstanceDescriptor(ci, New Object(-1) {})
-                Return instance
+                Return New InstanceDescriptor(ci, New Object() {})
             End If
 
             Return MyBase.ConvertTo(context, culture, value, destinationType)
