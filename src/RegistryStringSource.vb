@@ -138,7 +138,7 @@ Public NotInheritable Class RegistryStringSource
         End If
     End Sub
 
-    Private ReadOnly Property IStringSource_this(ByVal i As Integer) As String Implements IStringSource.Item
+    Private ReadOnly Property IStringSource_Item(ByVal i As Integer) As String Implements IStringSource.Item
         Get
             ' The index follows the sorted key order, which is the order the adapter
             ' enumerates.
